@@ -905,11 +905,11 @@ Partial Public Class Meters
         End If
 
         X1 = CInt(X1 - mySize2.Width / 2)
-        If (_Ecu = 32767) Then
+        If (_Ecu = 32767) And PEnabled Then
             G.DrawString("+++", Font, myBrush, X1, Y1)
-        ElseIf (_Ecu = 32766) Then
+        ElseIf (_Ecu = 32766) And PEnabled Then
             G.DrawString("###", Font, myBrush, X1, Y1)
-        ElseIf (_PValue < 0) Then
+        ElseIf (_PValue < 0) And PEnabled Then
             G.DrawString("---", Font, myBrush, X1, Y1)
         Else
             G.DrawString(CStr(PValue), Font, myBrush, X1, Y1)

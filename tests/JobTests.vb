@@ -1,0 +1,129 @@
+Imports Type = Meters.Meters.Type_Num
+
+''' <summary>One test a job of shared/JOBS.md, each through a Meters shown on a form.</summary>
+Public Class JobTests
+
+    ''' <summary>The round dial's angle for a reading with the default scale: 210 down to -30 over 0..3000.</summary>
+    Public Shared Function RoundAngle(ByVal Value As Double) As Double
+        Return 210 - 240 * Value / 3000
+    End Function
+
+    <Fact> Public Sub J1_RoundDial_PointerFollowsTheReading()
+        Using H As New Host(Type.Cricle)
+            H.Gauge.PValue = 750
+            Assert.True(H.RedAt(H.Round(RoundAngle(750))))
+            Assert.False(H.RedAt(H.Round(RoundAngle(2250))))
+            H.Gauge.PValue = 2250
+            Assert.True(H.RedAt(H.Round(RoundAngle(2250))))
+            Assert.False(H.RedAt(H.Round(RoundAngle(750))))
+        End Using
+    End Sub
+
+    <Fact> Public Sub J2_SquareDial_PointerFollowsTheReading()
+        Using H As New Host(Type.Square)
+            ' 180 down to 90 degrees over 0..3000.
+            H.Gauge.PValue = 1000
+            Assert.True(H.RedAt(H.Square(150, 0.6)))
+            Assert.False(H.RedAt(H.Square(120, 0.6)))
+            H.Gauge.PValue = 2000
+            Assert.True(H.RedAt(H.Square(120, 0.6)))
+            Assert.False(H.RedAt(H.Square(150, 0.6)))
+        End Using
+    End Sub
+
+    <Fact> Public Sub J3_LevelGauge_LiquidHeightAndColourFollowTheReading()
+        Using H As New Host(Type.Level)
+            H.Gauge.PMax = 100
+            For Each Value As Int32 In {30, 80}
+                H.Gauge.PValue = Value
+                Dim Tube As Int32 = CInt(H.Gauge.Height * 0.7)
+                Dim Top As Int32 = CInt(CInt((H.Gauge.Height - Tube) / 2.1) + (100 - Value) / 100 * Tube)
+                Dim Liquid As Color = Color.FromArgb(CInt(255 * (1 - Value / 100)), CInt(150 * Value / 100), CInt(230 * Value / 100))
+                Assert.InRange(LiquidTop(H, Liquid), Top - 1, Top + 1)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>The first row, from the top, where the tube shows the liquid's colour; -1 for none.</summary>
+    Public Shared Function LiquidTop(ByVal H As Host, ByVal Liquid As Color) As Int32
+        Dim B As Bitmap = H.Shot()
+        Dim Left As Int32 = CInt(H.Gauge.Width / 2 - 6)
+        For Y As Int32 = 0 To B.Height - 1
+            For X As Int32 = Left + 1 To Left + 11
+                Dim C As Color = B.GetPixel(X, Y)
+                If Math.Abs(CInt(C.R) - Liquid.R) + Math.Abs(CInt(C.G) - Liquid.G) + Math.Abs(CInt(C.B) - Liquid.B) < 40 Then Return Y
+            Next
+        Next
+        Return -1
+    End Function
+
+    <Fact> Public Sub J4_Thermometer_ColumnTopFollowsTheReading()
+        Using H As New Host(Type.Temperature)
+            For Each Value As Int32 In {600, 2400}
+                H.Gauge.PValue = Value
+                Dim Top As Int32 = CInt(ScaleBottom(H) - Value / 3000 * ScaleLength(H))
+                Assert.InRange(ColumnTop(H), Top - 1, Top + 1)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>The thermometer's scale: the tube's height less half its width of 12.</summary>
+    Public Shared Function ScaleLength(ByVal H As Host) As Int32
+        Return CInt(H.Gauge.Height * 0.68) - 6
+    End Function
+
+    Public Shared Function ScaleBottom(ByVal H As Host) As Int32
+        Return CInt((H.Gauge.Height - CInt(H.Gauge.Height * 0.68)) / 2.3) + ScaleLength(H)
+    End Function
+
+    ''' <summary>The first red row, from the top, in the middle of the thermometer's tube; -1 for none.</summary>
+    Public Shared Function ColumnTop(ByVal H As Host) As Int32
+        Dim B As Bitmap = H.Shot()
+        Dim X As Int32 = CInt(CInt(H.Gauge.Width / 2.5 - 6) + 6)
+        For Y As Int32 = 0 To B.Height - 1
+            If Host.IsRed(B.GetPixel(X, Y)) Then Return Y
+        Next
+        Return -1
+    End Function
+
+    <Fact> Public Sub J5_Disabled_DrawsGreyWithNoReading()
+        Using H As New Host(Type.Cricle)
+            ' The first minor tick, white when enabled and grey when not; the light doesn't reach it.
+            Dim PointerR As Int32 = CInt(Math.Min(H.Gauge.Width, H.Gauge.Height) / 2.64)
+            Dim Tick As New Point(CInt(CInt(H.Gauge.Width / 2) + 0.95 * PointerR * Math.Cos(202 * Math.PI / 180)), CInt(CInt(H.Gauge.Height / 2) - 0.95 * PointerR * Math.Sin(202 * Math.PI / 180)))
+            H.Gauge.PValue = 1500
+            H.Gauge.PEnabled = False
+            Assert.False(H.RedAt(H.Round(90)))
+            Assert.False(H.RedAt(H.Round(210)))
+            Assert.InRange(H.Shot().GetPixel(Tick.X, Tick.Y).G, 100, 160)
+            H.Gauge.PEnabled = True
+            ' The reading is 0 now.
+            Assert.True(H.RedAt(H.Round(210)))
+            Assert.InRange(H.Shot().GetPixel(Tick.X, Tick.Y).G, 220, 255)
+        End Using
+        Using H As New Host(Type.Temperature)
+            H.Gauge.PValue = 1500
+            H.Gauge.PEnabled = False
+            Assert.Equal(-1, ColumnTop(H))
+        End Using
+    End Sub
+
+    <Fact> Public Sub J6_ChangedSetterAndPaint_RedrawAtOnce()
+        Using H As New Host(Type.Cricle)
+            H.Gauge.PValue = 750
+            Assert.True(H.RedAt(H.Round(RoundAngle(750))))
+            H.Blank()
+            H.Gauge.PValue = 750
+            Assert.False(H.RedAt(H.Round(RoundAngle(750))))
+            H.Gauge.Invalidate()
+            H.Settle()
+            Assert.True(H.RedAt(H.Round(RoundAngle(750))))
+        End Using
+    End Sub
+
+    <Fact> Public Sub J7_ToolboxBitmapIsInTheAssembly()
+        Dim Attribute As ToolboxBitmapAttribute = CType(System.Attribute.GetCustomAttribute(GetType(Meters.Meters), GetType(ToolboxBitmapAttribute)), ToolboxBitmapAttribute)
+        Dim Image As Image = Attribute.GetImage(GetType(Meters.Meters))
+        Assert.Equal(New Size(16, 16), Image.Size)
+    End Sub
+End Class
