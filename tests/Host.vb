@@ -59,10 +59,10 @@ Public Class Host
         Return New Point(CInt(X0 + R * Math.Cos(Degrees * Math.PI / 180)), CInt(Y0 - R * Math.Sin(Degrees * Math.PI / 180)))
     End Function
 
-    ''' <summary>The point at Degrees, half the scale radius out from the round dial's centre.</summary>
-    Public Function Round(ByVal Degrees As Double) As Point
+    ''' <summary>The point at Degrees, Part of the scale radius out from the round dial's centre.</summary>
+    Public Function Round(ByVal Degrees As Double, Optional ByVal Part As Double = 0.5) As Point
         Dim PointerR As Int32 = CInt(Math.Min(Gauge.Width, Gauge.Height) / 2.64)
-        Return Polar(CInt(Gauge.Width / 2), CInt(Gauge.Height / 2), 0.5 * PointerR, Degrees)
+        Return Polar(CInt(Gauge.Width / 2), CInt(Gauge.Height / 2), Part * PointerR, Degrees)
     End Function
 
     ''' <summary>The point at Degrees, Part of the scale radius out from the square dial's pivot.</summary>

@@ -34,27 +34,30 @@ Public Class JobTests
     <Fact> Public Sub J3_LevelGauge_LiquidHeightAndColourFollowTheReading()
         Using H As New Host(Type.Level)
             H.Gauge.PMax = 100
+            Dim Tube As Int32 = CInt(H.Gauge.Height * 0.7)
+            Dim Bottom As Int32 = CInt((H.Gauge.Height - Tube) / 2.1) + Tube
             For Each Value As Int32 In {30, 80}
                 H.Gauge.PValue = Value
-                Dim Tube As Int32 = CInt(H.Gauge.Height * 0.7)
-                Dim Top As Int32 = CInt(CInt((H.Gauge.Height - Tube) / 2.1) + (100 - Value) / 100 * Tube)
                 Dim Liquid As Color = Color.FromArgb(CInt(255 * (1 - Value / 100)), CInt(150 * Value / 100), CInt(230 * Value / 100))
-                Assert.InRange(LiquidTop(H, Liquid), Top - 1, Top + 1)
+                Dim Rows As Int32() = LiquidRows(H, Liquid)
+                Assert.InRange(Rows(0), CInt(Bottom - Value / 100 * Tube) - 1, CInt(Bottom - Value / 100 * Tube) + 1)
+                Assert.InRange(Rows(1), Bottom - 2, Bottom)
             Next
         End Using
     End Sub
 
-    ''' <summary>The first row, from the top, where the tube shows the liquid's colour; -1 for none.</summary>
-    Public Shared Function LiquidTop(ByVal H As Host, ByVal Liquid As Color) As Int32
+    ''' <summary>The first and the last row where the tube shows the liquid's colour.</summary>
+    Public Shared Function LiquidRows(ByVal H As Host, ByVal Liquid As Color) As Int32()
         Dim B As Bitmap = H.Shot()
         Dim Left As Int32 = CInt(H.Gauge.Width / 2 - 6)
+        Dim Rows As New List(Of Int32)
         For Y As Int32 = 0 To B.Height - 1
             For X As Int32 = Left + 1 To Left + 11
                 Dim C As Color = B.GetPixel(X, Y)
-                If Math.Abs(CInt(C.R) - Liquid.R) + Math.Abs(CInt(C.G) - Liquid.G) + Math.Abs(CInt(C.B) - Liquid.B) < 40 Then Return Y
+                If Math.Abs(CInt(C.R) - Liquid.R) + Math.Abs(CInt(C.G) - Liquid.G) + Math.Abs(CInt(C.B) - Liquid.B) < 40 Then Rows.Add(Y)
             Next
         Next
-        Return -1
+        Return {Rows.Min(), Rows.Max()}
     End Function
 
     <Fact> Public Sub J4_Thermometer_ColumnTopFollowsTheReading()
@@ -89,8 +92,7 @@ Public Class JobTests
     <Fact> Public Sub J5_Disabled_DrawsGreyWithNoReading()
         Using H As New Host(Type.Cricle)
             ' The first minor tick, white when enabled and grey when not; the light doesn't reach it.
-            Dim PointerR As Int32 = CInt(Math.Min(H.Gauge.Width, H.Gauge.Height) / 2.64)
-            Dim Tick As New Point(CInt(CInt(H.Gauge.Width / 2) + 0.95 * PointerR * Math.Cos(202 * Math.PI / 180)), CInt(CInt(H.Gauge.Height / 2) - 0.95 * PointerR * Math.Sin(202 * Math.PI / 180)))
+            Dim Tick As Point = H.Round(202, 0.95)
             H.Gauge.PValue = 1500
             H.Gauge.PEnabled = False
             Assert.False(H.RedAt(H.Round(90)))
