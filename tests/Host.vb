@@ -73,6 +73,16 @@ Public Class Host
         Return Polar(CInt(CInt(Gauge.Width / 2) + PointerR / 2), CInt(CInt(Gauge.Height / 2) + PointerR / 2), Part * PointerR, Degrees)
     End Function
 
+    ''' <summary>The tube of the level gauge or the thermometer, 12 wide, where Draw_Level or Draw_Temperature puts it.</summary>
+    Public Function Tube() As Rectangle
+        If Gauge.PType = Meters.Meters.Type_Num.Level Then
+            Dim Height As Int32 = CInt(Gauge.Height * 0.7)
+            Return New Rectangle(CInt(Gauge.Width / 2 - 6), CInt((Gauge.Height - Height) / 2.1), 12, Height)
+        End If
+        Dim Tall As Int32 = CInt(Gauge.Height * 0.68)
+        Return New Rectangle(CInt(Gauge.Width / 2.5 - 6), CInt((Gauge.Height - Tall) / 2.3), 12, Tall)
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Form.Dispose()
     End Sub

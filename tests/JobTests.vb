@@ -34,8 +34,8 @@ Public Class JobTests
     <Fact> Public Sub J3_LevelGauge_LiquidHeightAndColourFollowTheReading()
         Using H As New Host(Type.Level)
             H.Gauge.PMax = 100
-            Dim Tube As Int32 = CInt(H.Gauge.Height * 0.7)
-            Dim Bottom As Int32 = CInt((H.Gauge.Height - Tube) / 2.1) + Tube
+            Dim Tube As Int32 = H.Tube().Height
+            Dim Bottom As Int32 = H.Tube().Bottom
             For Each Value As Int32 In {30, 80}
                 H.Gauge.PValue = Value
                 Dim Liquid As Color = Color.FromArgb(CInt(255 * (1 - Value / 100)), CInt(150 * Value / 100), CInt(230 * Value / 100))
@@ -49,7 +49,7 @@ Public Class JobTests
     ''' <summary>The first and the last row where the tube shows the liquid's colour.</summary>
     Public Shared Function LiquidRows(ByVal H As Host, ByVal Liquid As Color) As Int32()
         Dim B As Bitmap = H.Shot()
-        Dim Left As Int32 = CInt(H.Gauge.Width / 2 - 6)
+        Dim Left As Int32 = H.Tube().Left
         Dim Rows As New List(Of Int32)
         For Y As Int32 = 0 To B.Height - 1
             For X As Int32 = Left + 1 To Left + 11
@@ -64,25 +64,21 @@ Public Class JobTests
         Using H As New Host(Type.Temperature)
             For Each Value As Int32 In {600, 2400}
                 H.Gauge.PValue = Value
-                Dim Top As Int32 = CInt(ScaleBottom(H) - Value / 3000 * ScaleLength(H))
+                Dim Top As Int32 = ScaleRow(H, Value / 3000)
                 Assert.InRange(ColumnTop(H), Top - 1, Top + 1)
             Next
         End Using
     End Sub
 
-    ''' <summary>The thermometer's scale: the tube's height less half its width of 12.</summary>
-    Public Shared Function ScaleLength(ByVal H As Host) As Int32
-        Return CInt(H.Gauge.Height * 0.68) - 6
-    End Function
-
-    Public Shared Function ScaleBottom(ByVal H As Host) As Int32
-        Return CInt((H.Gauge.Height - CInt(H.Gauge.Height * 0.68)) / 2.3) + ScaleLength(H)
+    ''' <summary>The row at Part of the thermometer's scale, which is the tube less half its width at the bottom.</summary>
+    Public Shared Function ScaleRow(ByVal H As Host, ByVal Part As Double) As Int32
+        Return CInt(H.Tube().Bottom - 6 - Part * (H.Tube().Height - 6))
     End Function
 
     ''' <summary>The first red row, from the top, in the middle of the thermometer's tube; -1 for none.</summary>
     Public Shared Function ColumnTop(ByVal H As Host) As Int32
         Dim B As Bitmap = H.Shot()
-        Dim X As Int32 = CInt(CInt(H.Gauge.Width / 2.5 - 6) + 6)
+        Dim X As Int32 = H.Tube().Left + 6
         For Y As Int32 = 0 To B.Height - 1
             If Host.IsRed(B.GetPixel(X, Y)) Then Return Y
         Next

@@ -38,7 +38,7 @@ Public Class RuleTests
         Using H As New Host(Type.Temperature)
             H.Gauge.Pbl = Pbl
             H.Gauge.PValue = Value
-            Dim Top As Int32 = CInt(JobTests.ScaleBottom(H) - Part * JobTests.ScaleLength(H))
+            Dim Top As Int32 = JobTests.ScaleRow(H, Part)
             Assert.InRange(JobTests.ColumnTop(H), Top - 1, Top + 1)
         End Using
     End Sub
@@ -50,24 +50,23 @@ Public Class RuleTests
         End Using
     End Sub
 
-    ''' <summary>The colours at the left and right edges inside a tube, on its top row.</summary>
-    Public Shared Function TubeEdges(ByVal H As Host, ByVal Left As Int32, ByVal Top As Int32) As Color()
+    ''' <summary>The colours at the left and right edges inside a tube, near its top.</summary>
+    Public Shared Function TubeEdges(ByVal H As Host) As Color()
         Dim B As Bitmap = H.Shot()
-        Return {B.GetPixel(Left + 1, Top + 1), B.GetPixel(Left + 11, Top + 1)}
+        Dim Tube As Rectangle = H.Tube()
+        Return {B.GetPixel(Tube.Left + 1, Tube.Top + 3), B.GetPixel(Tube.Left + 11, Tube.Top + 3)}
     End Function
 
     <Fact> Public Sub LevelAndThermometer_ShadeTheirTubesIn3D_LevelFlatOnRequest()
         Using H As New Host(Type.Level)
-            Dim Left As Int32 = CInt(H.Gauge.Width / 2 - 6)
-            Dim Top As Int32 = CInt((H.Gauge.Height - CInt(H.Gauge.Height * 0.7)) / 2.1) + 2
-            Dim Edges As Color() = TubeEdges(H, Left, Top)
+            Dim Edges As Color() = TubeEdges(H)
             Assert.True(CInt(Edges(1).R) - Edges(0).R > 20, "the level tube is shaded")
             H.Gauge.PLevelBarDisplay3D = False
-            Edges = TubeEdges(H, Left, Top)
+            Edges = TubeEdges(H)
             Assert.Equal(Edges(0), Edges(1))
         End Using
         Using H As New Host(Type.Temperature)
-            Dim Edges As Color() = TubeEdges(H, CInt(H.Gauge.Width / 2.5 - 6), CInt((H.Gauge.Height - CInt(H.Gauge.Height * 0.68)) / 2.3) + 2)
+            Dim Edges As Color() = TubeEdges(H)
             Assert.True(CInt(Edges(0).R) - Edges(1).R > 10, "the thermometer tube is shaded")
         End Using
     End Sub
