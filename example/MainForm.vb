@@ -15,8 +15,6 @@ Public Class MainForm
         Dim Panel As New FlowLayoutPanel With {.AutoSize = True}
         For Each T As Meters.Meters.Type_Num In [Enum].GetValues(GetType(Meters.Meters.Type_Num))
             Dim Gauge As New Meters.Meters With {.PType = T}
-            ' The level gauge shows PValue as a percent of its tube.
-            If T = Meters.Meters.Type_Num.Level Then Gauge.PMax = 100
             Gauges.Add(Gauge)
             Panel.Controls.Add(Gauge)
         Next

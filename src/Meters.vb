@@ -1459,7 +1459,7 @@ Partial Public Class Meters
         If (ratio < 0.0) Then ratio = 0.0
 
         left = X0
-        top = CInt(Y0 + (PMax - PValue) / 100 * CSng(h))
+        top = CInt(Y0 + (100 - PValue) / 100 * CSng(h))
         w1 = CInt(PBarGraphwidth)
         ' The liquid height treats PValue as a percentage of h: 50 on a 140-pixel tube fills
         ' 70 pixels.
@@ -1807,7 +1807,9 @@ Partial Public Class Meters
     ''' </summary>
     Private Sub DrawImage(ByRef G As Graphics, ByRef bmp As Bitmap)
 
-        Me.CreateGraphics.DrawImage(bmp, 0, 0) ' '定位，0，0处开始画
+        Dim CG As Graphics = Me.CreateGraphics
+        CG.DrawImage(bmp, 0, 0) ' '定位，0，0处开始画
+        CG.Dispose()
         G.Dispose()
         bmp.Dispose()
         ' Each draw creates many pens, brushes, fonts and paths. Every tenth call a collection

@@ -33,7 +33,6 @@ Public Class JobTests
 
     <Fact> Public Sub J3_LevelGauge_LiquidHeightAndColourFollowTheReading()
         Using H As New Host(Type.Level)
-            H.Gauge.PMax = 100
             Dim Tube As Int32 = H.Tube().Height
             Dim Bottom As Int32 = H.Tube().Bottom
             For Each Value As Int32 In {30, 80}
