@@ -1095,9 +1095,9 @@ Partial Public Class Meters
 
         ' The square takes the shorter side of the control.
         If Me.Height < Me.Width Then
-            SquareR = CInt(Me.Height / 1.0)
+            SquareR = Me.Height
         Else
-            SquareR = CInt(Me.Width / 1.0)
+            SquareR = Me.Width
         End If
 
         ' Kept even so that the centred rectangles built with /2 land on whole pixels on both
@@ -1459,11 +1459,11 @@ Partial Public Class Meters
         If (ratio < 0.0) Then ratio = 0.0
 
         left = X0
-        top = CInt(Y0 + (100 - PValue) / 100 * CSng(h))
+        top = CInt(Y0 + (100 - PValue) / 100 * h)
         w1 = CInt(PBarGraphwidth)
         ' The liquid height treats PValue as a percentage of h: 50 on a 140-pixel tube fills
         ' 70 pixels.
-        h1 = CInt(PValue / 100 * CSng(h))
+        h1 = CInt(PValue / 100 * h)
         myRec2 = New Rectangle(left, top, w1, h1)
 
         myBrush = New SolidBrush(Color.FromArgb(CInt(255 * (1 - ratio)), CInt(150 * ratio), CInt(230 * ratio)))
@@ -1509,7 +1509,7 @@ Partial Public Class Meters
         FontSize = CSng(10 * (PointerR / 200))
         Font = New Font("Arial", FontSize, FontStyle.Bold)
         Dim mySize2 As SizeF = G.MeasureString(PName, Font)
-        G.DrawString(PName, Font, myBrush, CSng(X1 - mySize2.Width / 2), CSng(Y1))
+        G.DrawString(PName, Font, myBrush, X1 - mySize2.Width / 2, Y1)
 
 
         PointerR = CInt(Me.Height * 0.75)
